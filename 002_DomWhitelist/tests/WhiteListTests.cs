@@ -29,5 +29,16 @@ namespace DomWhitelist.Tests
         {
             Assert.Throws<ArgumentException>(() => new WhiteList().LoadConfig("1|1|a.org|A.org"));
         }
+
+        [Fact]
+        public void OptionsUISavesAConfigThatLoads()
+        {
+            var ui = new WhiteList().GetOptionsUI();
+            ui.LoadData("1|2|x.org|*.y.org");
+            var list = new WhiteList();
+            list.LoadConfig(ui.SaveData());
+            Assert.Equal(2, Skip(list, "z.y.org"));
+            Assert.Equal(0, Skip(list, "z.x.org"));
+        }
     }
 }
