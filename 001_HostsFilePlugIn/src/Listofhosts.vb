@@ -1,7 +1,7 @@
 Imports System.Math
 Imports System.ComponentModel
 Imports System.Net.Sockets
-Imports SharedDNSPlugin
+Imports WelviLix.SimpleDNS.Plugin
 
 Partial Friend Class ListOfHosts
 
@@ -86,5 +86,51 @@ Partial Friend Class ListOfHosts
 
     End Class
 #End Region
+
+    Private ReadOnly Forward4 As New Dictionary(Of DomainName, IPAddress)
+    Private ReadOnly Forward6 As New Dictionary(Of DomainName, IPAddress)
+    Private ReadOnly Reverse4 As New Dictionary(Of MyIPv4, DomainName)
+    Private ReadOnly Reverse6 As New Dictionary(Of MyIPv6, DomainName)
+
+    ' <summary>
+    ' Reads a hosts file: each line an address, then one or more names; '#' starts a comment.
+    ' The first entry of a name or address wins.
+    ' </summary>
+    Friend Sub New(ByVal path As String)
+        For Each line In IO.File.ReadAllLines(path)
+            Dim fields = line.Split("#"c)(0).Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+            Dim ip As IPAddress = Nothing
+            If fields.Length < 2 OrElse Not IPAddress.TryParse(fields(0), ip) Then Continue For
+            Dim names = fields.Skip(1).Select(AddressOf DomainName.Parse).ToArray()
+            Dim forward = If(ip.AddressFamily = AddressFamily.InterNetwork, Forward4, Forward6)
+            For Each name In names
+                If Not forward.ContainsKey(name) Then forward.Add(name, ip)
+            Next
+            If ip.AddressFamily = AddressFamily.InterNetwork Then
+                Dim key As New MyIPv4(ip.GetAddressBytes())
+                If Not Reverse4.ContainsKey(key) Then Reverse4.Add(key, names(0))
+            Else
+                Dim key As New MyIPv6(ip.GetAddressBytes())
+                If Not Reverse6.ContainsKey(key) Then Reverse6.Add(key, names(0))
+            End If
+        Next
+    End Sub
+
+    Friend Function Lookup(ByVal name As DomainName, ByVal family As AddressFamily) As IPAddress
+        Dim ip As IPAddress = Nothing
+        Dim forward = If(family = AddressFamily.InterNetwork, Forward4, Forward6)
+        forward.TryGetValue(name, ip)
+        Return ip
+    End Function
+
+    Friend Function LookupReverse(ByVal ip As IPAddress) As DomainName
+        Dim name As DomainName = Nothing
+        If ip.AddressFamily = AddressFamily.InterNetwork Then
+            Reverse4.TryGetValue(New MyIPv4(ip.GetAddressBytes()), name)
+        Else
+            Reverse6.TryGetValue(New MyIPv6(ip.GetAddressBytes()), name)
+        End If
+        Return name
+    End Function
 
 End Class
