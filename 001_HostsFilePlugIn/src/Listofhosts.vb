@@ -94,24 +94,22 @@ Partial Friend Class ListOfHosts
 
     ' <summary>
     ' Reads a hosts file: each line an address, then one or more names; '#' starts a comment.
-    ' The first entry of a name or address wins.
+    ' It is read from the last line up, so that the first entry of a name or address wins.
     ' </summary>
     Friend Sub New(ByVal path As String)
-        For Each line In IO.File.ReadAllLines(path)
+        For Each line In IO.File.ReadAllLines(path).Reverse()
             Dim fields = line.Split("#"c)(0).Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
             Dim ip As IPAddress = Nothing
             If fields.Length < 2 OrElse Not IPAddress.TryParse(fields(0), ip) Then Continue For
             Dim names = fields.Skip(1).Select(AddressOf DomainName.Parse).ToArray()
             Dim forward = If(ip.AddressFamily = AddressFamily.InterNetwork, Forward4, Forward6)
             For Each name In names
-                If Not forward.ContainsKey(name) Then forward.Add(name, ip)
+                forward(name) = ip
             Next
             If ip.AddressFamily = AddressFamily.InterNetwork Then
-                Dim key As New MyIPv4(ip.GetAddressBytes())
-                If Not Reverse4.ContainsKey(key) Then Reverse4.Add(key, names(0))
+                Reverse4(New MyIPv4(ip.GetAddressBytes())) = names(0)
             Else
-                Dim key As New MyIPv6(ip.GetAddressBytes())
-                If Not Reverse6.ContainsKey(key) Then Reverse6.Add(key, names(0))
+                Reverse6(New MyIPv6(ip.GetAddressBytes())) = names(0)
             End If
         Next
     End Sub

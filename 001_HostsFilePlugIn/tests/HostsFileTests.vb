@@ -3,7 +3,7 @@ Public Class HostsFileTests
     <Fact>
     Public Sub AnswersLookUpsFromTheHostsFile()
         Dim path = IO.Path.GetTempFileName()
-        IO.File.WriteAllLines(path, {"# a comment", "192.0.2.7 Host.example alias # same host", "2001:db8::7 host.example", "bad-address bad.example"})
+        IO.File.WriteAllLines(path, {"# a comment", "192.0.2.7 Host.example alias # same host", "2001:db8::7 host.example", "bad-address bad.example", "192.0.2.8 alias", "192.0.2.7 other"})
         Dim ui = New HostsFile().GetOptionsUI()
         ui.LoadData(PipeEncode({"1", path, "60"}))
         Dim plugin As IGetHostPlugIn = New HostsFile()
