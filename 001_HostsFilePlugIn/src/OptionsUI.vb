@@ -12,6 +12,7 @@ Public Class OptionsUI
         Controls.Add(PathBox)
         Controls.Add(New Label With {.Text = "TTL in seconds:", .Location = New Drawing.Point(8, 52), .AutoSize = True})
         Controls.Add(TTLBox)
+        Size = New Drawing.Size(320, 100)
     End Sub
 
     Public Overrides Sub LoadData(ByVal config As String)

@@ -15,7 +15,7 @@ namespace DomWhitelist
     public class OptionsUI : WelviLix.SimpleDNS.Plugin.OptionsUI
     {
         private readonly NumericUpDown SkipCount = new NumericUpDown { Minimum = 1, Value = 1, Location = new Point(8, 24) };
-        private readonly TextBox Domains = new TextBox { Multiline = true, ScrollBars = ScrollBars.Vertical, Location = new Point(8, 72), Size = new Size(300, 160) };
+        private readonly TextBox Domains = new TextBox { Multiline = true, AcceptsReturn = true, ScrollBars = ScrollBars.Vertical, Location = new Point(8, 72), Size = new Size(300, 160) };
 
         public OptionsUI()
         {
@@ -23,7 +23,7 @@ namespace DomWhitelist
             Controls.Add(SkipCount);
             Controls.Add(new Label { Text = "Domains, one a line (*.name: that name and all below it):", Location = new Point(8, 52), AutoSize = true });
             Controls.Add(Domains);
-            Size = new Size(320, 240);
+            Size = new Size(360, 240);
         }
 
         private IEnumerable<string> Lines()
