@@ -71,7 +71,7 @@ Partial Friend Class ListOfHosts
                 Return CInt(hash)
             End If
             ' Yields the same bit pattern as an unchecked cast, e.g. &HFFFFFFFF gives -1.
-            Return -(Integer.MaxValue - CInt(hash And 2147483647UL)) - 1
+            Return -(Integer.MaxValue - CInt(hash And Integer.MaxValue)) - 1
         End Function
 
         Public Overloads Function Equals(ByVal other As MyIPv6) As Boolean Implements System.IEquatable(Of MyIPv6).Equals
